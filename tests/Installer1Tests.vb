@@ -23,4 +23,13 @@ Public Class Installer1Tests
         Assert.False(New Installer1().CreateShortCut("Full Customize Address Book", desktop, "/x/AddressBook.exe", "/x", "/x/AddressBook.exe", 0))
         Assert.False(Directory.Exists(desktop))
     End Sub
+
+    <Fact>
+    Public Sub CreateShortCutReplacesAnExistingShortcut()
+        Dim desktop As String = NewFolder()
+        Dim link As String = Path.Combine(desktop, "Full Customize Address Book.lnk")
+        File.WriteAllText(link, "old shortcut")
+        Assert.True(New Installer1().CreateShortCut("Full Customize Address Book", desktop, "/x/AddressBook.exe", "/x", "/x/AddressBook.exe", 0))
+        Assert.Equal("/x/AddressBook.exe", File.ReadAllLines(link)(0))
+    End Sub
 End Class
