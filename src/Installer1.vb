@@ -33,7 +33,7 @@ Public Class Installer1
         If status = True Then
             Dim IsFontNotUpdate As Boolean = False
             Try
-                status = My.Computer.FileSystem.FileExists(newpath + "\shruti.ttf")
+                status = My.Computer.FileSystem.FileExists(newpath + "\Shruti.ttf")
                 If status = True Then
                     Try
                         'Backup

@@ -34,4 +34,16 @@ Public Class AfterInstallTests
         Assert.Empty(Directory.GetFiles(Fonts))
         Assert.Equal(Install & "\AddressBook.exe", ShortcutTarget())
     End Sub
+
+    <Fact>
+    Public Sub BacksTheOldFontUpOnceIntoOldFont()
+        File.WriteAllText(Path.Combine(Fonts, "Shruti.ttf"), "old font")
+        File.WriteAllText(Path.Combine(Install, "Shruti.ttf"), "new font")
+        Program.RunInstall(Install)
+        Assert.Equal("new font", File.ReadAllText(Path.Combine(Fonts, "Shruti.ttf")))
+        File.WriteAllText(Path.Combine(Install, "Shruti.ttf"), "newer font")
+        Program.RunInstall(Install)
+        Assert.Equal("newer font", File.ReadAllText(Path.Combine(Fonts, "Shruti.ttf")))
+        Assert.Equal("old font", File.ReadAllText(Path.Combine(Install, "OldFont", "Shruti.ttf")))
+    End Sub
 End Class
