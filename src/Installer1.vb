@@ -110,7 +110,7 @@ Public Class Installer1
         Try
             Dim directorySecurity As DirectorySecurity = Directory.GetAccessControl(path)
             Dim SID As SecurityIdentifier = New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
-            directorySecurity.AddAccessRule(New FileSystemAccessRule(SID, FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow))
+            directorySecurity.AddAccessRule(New FileSystemAccessRule(SID, FileSystemRights.Modify, InheritanceFlags.ContainerInherit, PropagationFlags.None, AccessControlType.Allow))
             Directory.SetAccessControl(path, directorySecurity)
             Return True
         Catch ex As Exception
