@@ -47,6 +47,8 @@ Public Class Installer1
                             My.Computer.FileSystem.CopyFile(newpath + "\Shruti.ttf", temp + "\Shruti.ttf")
                         End If
                     Catch ex
+                        IsFontNotUpdate = True
+                        Throw
                     End Try
                     Try
                         System.Threading.Thread.Sleep(200)
