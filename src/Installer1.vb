@@ -102,8 +102,11 @@ Public Class Installer1
         Dim ExitCode As Int32
         Dim ActualProcess As Process
         ActualProcess = Process.Start(sti)
-        ActualProcess.WaitForExit(Timeout)
-        ExitCode = ActualProcess.ExitCode
+        If ActualProcess.WaitForExit(Timeout) Then
+            ExitCode = ActualProcess.ExitCode
+        Else
+            ExitCode = -1
+        End If
         ActualProcess.Close()
         Return ExitCode
     End Function
