@@ -131,7 +131,7 @@ Public Class Installer1
             If creationDir = "ALLUSERDESKTOP" Then
                 creationDir = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                 If Environment.OSVersion.Version.Major = 5 Then creationDir = Environment.ExpandEnvironmentVariables("%ALLUSERSPROFILE%") & "\Desktop"
-                If Environment.OSVersion.Version.Major = 6 Then creationDir = Environment.ExpandEnvironmentVariables("%PUBLIC%") & "\Desktop"
+                If Environment.OSVersion.Version.Major >= 6 Then creationDir = Environment.ExpandEnvironmentVariables("%PUBLIC%") & "\Desktop"
             End If
 
             'creationDir
