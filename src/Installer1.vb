@@ -18,33 +18,33 @@ Public Class Installer1
     End Sub
 
     Private Sub Installer_AfterInstall(sender As Object, e As System.Configuration.Install.InstallEventArgs) Handles Me.AfterInstall
-        Dim temp As String
+        Dim oldFontPath As String
         Dim status As Boolean
         Dim ex As Exception
-        Dim newpath As String
+        Dim fontsPath As String
 
         Dim path As String = Context.Parameters("arg1")
         SetDirectoryAccessControl(path)
 
-        newpath = Environment.GetEnvironmentVariable("windir") + "\fonts"
-        temp = path + "\OldFont"
+        fontsPath = Environment.GetEnvironmentVariable("windir") + "\fonts"
+        oldFontPath = path + "\OldFont"
 
         status = My.Computer.FileSystem.FileExists(path + "\Shruti.ttf")
         If status = True Then
             Dim IsFontNotUpdate As Boolean = False
             Try
-                status = My.Computer.FileSystem.FileExists(newpath + "\Shruti.ttf")
+                status = My.Computer.FileSystem.FileExists(fontsPath + "\Shruti.ttf")
                 If status = True Then
                     Try
                         'Backup
-                        status = My.Computer.FileSystem.DirectoryExists(temp)
+                        status = My.Computer.FileSystem.DirectoryExists(oldFontPath)
                         If status = False Then
-                            My.Computer.FileSystem.CreateDirectory(temp)
+                            My.Computer.FileSystem.CreateDirectory(oldFontPath)
                             System.Threading.Thread.Sleep(200)
                         End If
-                        status = My.Computer.FileSystem.FileExists(temp + "\Shruti.ttf")
+                        status = My.Computer.FileSystem.FileExists(oldFontPath + "\Shruti.ttf")
                         If status = False Then
-                            My.Computer.FileSystem.CopyFile(newpath + "\Shruti.ttf", temp + "\Shruti.ttf")
+                            My.Computer.FileSystem.CopyFile(fontsPath + "\Shruti.ttf", oldFontPath + "\Shruti.ttf")
                         End If
                     Catch ex
                         IsFontNotUpdate = True
@@ -52,16 +52,16 @@ Public Class Installer1
                     End Try
                     Try
                         System.Threading.Thread.Sleep(200)
-                        RemoveFontResource(newpath + "\Shruti.ttf")
+                        RemoveFontResource(fontsPath + "\Shruti.ttf")
                         System.Threading.Thread.Sleep(200)
-                        My.Computer.FileSystem.DeleteFile(newpath + "\Shruti.ttf")
+                        My.Computer.FileSystem.DeleteFile(fontsPath + "\Shruti.ttf")
                         System.Threading.Thread.Sleep(200)
                     Catch ex
                         IsFontNotUpdate = True
                         Try
-                            status = My.Computer.FileSystem.FileExists(newpath + "\Shruti.ttf")
+                            status = My.Computer.FileSystem.FileExists(fontsPath + "\Shruti.ttf")
                             If status Then
-                                AddFontResource(newpath + "\Shruti.ttf")
+                                AddFontResource(fontsPath + "\Shruti.ttf")
                             End If
                         Catch
                         End Try
@@ -74,9 +74,9 @@ Public Class Installer1
             Try
                 status = Not IsFontNotUpdate
                 If status = True Then
-                    My.Computer.FileSystem.CopyFile(path + "\Shruti.ttf", newpath + "\Shruti.ttf", True)
+                    My.Computer.FileSystem.CopyFile(path + "\Shruti.ttf", fontsPath + "\Shruti.ttf", True)
                     System.Threading.Thread.Sleep(200)
-                    AddFontResource(newpath + "\Shruti.ttf")
+                    AddFontResource(fontsPath + "\Shruti.ttf")
                     System.Threading.Thread.Sleep(200)
                 End If
             Catch ex
